@@ -19,7 +19,7 @@ End Module
 Public Class WmiServices
 
     Private Shared ReadOnly QueryPattern As New Regex("^\s*SELECT\s+\*\s+FROM\s+(\w+)(\s+WHERE\s+(.*\S))?\s*$", RegexOptions.IgnoreCase)
-    Private Shared ReadOnly ConditionPattern As New Regex("\G\s*(\w+)\s*=\s*'((?:\\.|[^'\\])*)'\s*(OR\b|$)", RegexOptions.IgnoreCase)
+    Private Shared ReadOnly ConditionPattern As New Regex("\G\s*(\w+)\s*=\s*'((?:\\.|[^'\\])*)'\s*(?:OR\s+(?=\w)|$)", RegexOptions.IgnoreCase)
 
     Public Function InstancesOf(ByVal ClassName As String) As List(Of WmiObject)
         Return ExecQuery("SELECT * FROM " & ClassName)
