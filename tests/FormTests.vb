@@ -1,5 +1,3 @@
-Imports System.Windows.Forms
-
 ''' <summary>
 ''' The settings dialog, in this process under an X server. Every setting is stored first, so that
 ''' no Log call looks for a host here, and the handlers that would open a message box are left out.
@@ -10,10 +8,8 @@ Public Class FormTests
         Return CType(Frm.Controls.Find(Name, True)(0), T)
     End Function
 
-    Private Shared Function Invoke(ByVal Target As Object, ByVal Name As String, ParamArray Args() As Object) As Object
-        Dim Flags = Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static
-        Dim TargetType As Type = If(TypeOf Target Is Type, CType(Target, Type), Target.GetType())
-        Return TargetType.GetMethod(Name, Flags).Invoke(If(TypeOf Target Is Type, Nothing, Target), Args)
+    Private Shared Function Invoke(ByVal Frm As Form, ByVal Name As String, ParamArray Args() As Object) As Object
+        Return Frm.GetType().GetMethod(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Frm, Args)
     End Function
 
     Private Shared Function Nodes(ByVal Tree As TreeView) As String()
@@ -53,7 +49,7 @@ Public Class FormTests
             Find(Of CheckBox)(Frm, "CheckBox2").Checked = True
             Find(Of TextBox)(Frm, "TextBox1").Text = "there"
             Assert.True(CBool(Invoke(Frm, "RetrieveValues")))
-            Invoke(GetType(HM_Plugin.Plugin).Assembly.GetType("HM_Plugin.Module1"), "WriteValues")
+            GetType(HM_Plugin.Plugin).Assembly.GetType("HM_Plugin.Module1").GetMethod("WriteValues").Invoke(Nothing, Nothing)
         End Using
 
         Assert.Equal("90", TheHost.Setting("CheckSeconds"))
