@@ -18,7 +18,7 @@ End Module
 
 Public Class WmiServices
 
-    Private Shared ReadOnly QueryPattern As New Regex("^\s*SELECT\s+\*\s+FROM\s+(\w+)(\s+WHERE\s+(.*\S))?\s*$", RegexOptions.IgnoreCase)
+    Private Shared ReadOnly QueryPattern As New Regex("^\s*SELECT\s+\*\s+FROM\s+(\w+)(?:\s+WHERE\s+(.*\S))?\s*$", RegexOptions.IgnoreCase)
     Private Shared ReadOnly ConditionPattern As New Regex("\G\s*(\w+)\s*=\s*'((?:\\.|[^'\\])*)'\s*(?:OR\s+(?=\w)|$)", RegexOptions.IgnoreCase)
 
     Public Function InstancesOf(ByVal ClassName As String) As List(Of WmiObject)
@@ -33,7 +33,7 @@ Public Class WmiServices
 
         Dim Conditions As New List(Of KeyValuePair(Of String, String))
         If QueryMatch.Groups(2).Success Then
-            Dim Where As String = QueryMatch.Groups(3).Value
+            Dim Where As String = QueryMatch.Groups(2).Value
             Dim Position As Integer = 0
             Do
                 Dim Condition As Match = ConditionPattern.Match(Where, Position)
