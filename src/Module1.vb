@@ -10,7 +10,7 @@ Module Module1
     Private IconName As String = "HM_Plugin.Services.ico"
     ''' <summary>
     ''' Row 0 holds the flag: "1" checks the service and "0" skips it. Row 1 holds the display name.
-    ''' Columns 0 to 150 give room for 151 services.
+    ''' Columns 0 to 150 give room for 151 services, and the array grows when more are read.
     ''' </summary>
     Public ServiceArray(1, 150) As String
     Dim ServiceName As String
@@ -356,6 +356,7 @@ Module Module1
             NumOfService = 0
             objServiceList = GetObject("winmgmts:{impersonationLevel=impersonate,(Backup)}!\\" & Hostname & "\root\cimv2").ExecQuery("SELECT * FROM Win32_Service")
             For Each objService In objServiceList
+                If NumOfService > UBound(ServiceArray, 2) Then ReDim Preserve ServiceArray(1, NumOfService)
                 ' Only services with start mode "Auto" are flagged for checking by default.
                 If objService.StartMode = "Auto" Then
                     ServiceArray(0, NumOfService) = "1"
@@ -415,6 +416,7 @@ Module Module1
                 Dim myKey As RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\HealthMonitor\Check\" & _Name & "\ServiceList", False)
                 Dim s As String
                 For Each s In myKey.GetValueNames
+                    If NumOfService2 > UBound(ServiceArray, 2) Then ReDim Preserve ServiceArray(1, NumOfService2)
                     ServiceArray(1, NumOfService2) = s.ToString
                     ServiceArray(0, NumOfService2) = CStr(myKey.GetValue(s))
                     NumOfService2 = NumOfService2 + 1
@@ -602,8 +604,7 @@ Module Module1
             End While
 
             ' Values are converted during assignment, so one that fails CInt or CBool stops the
-            ' import with the earlier fields already changed. NumOfService must stay within 0 to
-            ' 150.
+            ' import with the earlier fields already changed.
             If Simulate = False And ImportError = False Then
                 'saves params that are available in the config file
                 CheckSeconds = CInt(SearchParameter(myDoc, "CheckSeconds"))
@@ -611,6 +612,7 @@ Module Module1
                 LoggingEnabled = CBool(SearchParameter(myDoc, "LoggingEnabled"))
                 Hostname = SearchParameter(myDoc, "Hostname")
                 NumOfService = CInt(SearchParameter(myDoc, "NumOfService"))
+                If NumOfService > UBound(ServiceArray, 2) Then ReDim Preserve ServiceArray(1, NumOfService)
                 X = NumOfService
                 While X >= 0
                     ServiceArray(1, X) = SearchParameter(myDoc, "ServiceArray_1_" & CStr(X))

@@ -47,6 +47,8 @@ Public Class Host
         Info.UseShellExecute = False
         Info.RedirectStandardOutput = True
         Info.EnvironmentVariables("WMI_SERVICES") = Table
+        ' With no display, a message box fails the run at once instead of waiting for a click.
+        Info.EnvironmentVariables.Remove("DISPLAY")
         Dim Output As New Text.StringBuilder()
         Using Proc As Process = Process.Start(Info)
             AddHandler Proc.OutputDataReceived,

@@ -59,6 +59,20 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub MoreServicesThanTheFirstArrayHoldsAreStoredCheckedAndImported()
+        Dim Services = Enumerable.Range(0, 200).Select(Function(i) "Service " & i & vbTab & "Auto" & vbTab & If(i = 199, "Stopped", "Running")).ToArray()
+        Dim TheHost As New Host(Services)
+        TheHost.Run("export big.xml")
+        Assert.Equal("1", TheHost.ServiceFlag("Service 199"))
+        Assert.Contains("Details: Service 199: Stopped", TheHost.Run("check"))
+
+        Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree(Host.KeyName)
+        TheHost.WriteTable(Spooler)
+        Assert.Contains("True", TheHost.Run("import big.xml"))
+        Assert.Equal("1", TheHost.ServiceFlag("Service 199"))
+    End Sub
+
+    <Fact>
     Public Sub ScheduledChecksNotifyLogAndLogTheRecovery()
         Dim TheHost As New Host(Spooler, Update)
         Assert.Contains("True", TheHost.Run("import """ & SettingsFile(TheHost, "True") & """"))
