@@ -546,6 +546,12 @@ Module Module1
             result = 2
             ResultMessage = "Error performing check"
             Log(ex.ToString)
+            If interactive = False Then Call Notify(result, ResultMessage)
+            LastTime = Now
+            LastResult = result
+            WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & _Name & "\GetLastStatus", CStr(result))
+            WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & _Name & "\GetLastStatusDetails", ResultMessage)
+            WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & _Name & "\GetLastCheckTime", Now.ToString(myDTFI))
         End Try
 
     End Sub

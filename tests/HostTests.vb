@@ -52,10 +52,18 @@ Public Class HostTests
     End Sub
 
     <Fact>
-    Public Sub NoFlaggedServiceEndsTheCheckInItsCatch()
+    Public Sub AFailedCheckIsStoredAndNotified()
         Dim TheHost As New Host(Fax)
-        Assert.Contains("Status: 0", TheHost.Run("check"))
+        Dim Output As String = TheHost.Run("check")
         Assert.Contains("Invalid query: Select * from Win32_Service WHERE", TheHost.Log)
+        Assert.Contains("Status: 2", Output)
+        Assert.Contains("Details: Error performing check", Output)
+
+        TheHost.Run("import """ & SettingsFile(TheHost, "True") & """")
+        IO.File.Delete(TheHost.Table)
+        Output = TheHost.Run("run 2")
+        Assert.Contains("Notification: there | CheckServices | 2 | 0 |", Output)
+        Assert.Contains("| Error performing check |", Output)
     End Sub
 
     <Fact>
