@@ -286,6 +286,7 @@ Module Module1
         Try
             Dim myKey As RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(KeyName, False)
             CountSubKey = myKey.ValueCount
+            myKey.Close()
         Catch
             CountSubKey = 0
         End Try
@@ -421,6 +422,7 @@ Module Module1
                     ServiceArray(0, NumOfService2) = CStr(myKey.GetValue(s))
                     NumOfService2 = NumOfService2 + 1
                 Next
+                myKey.Close()
                 ' Turned into the last index as in GetServiceList, e.g. 12 registry values give
                 ' NumOfService = 11.
                 NumOfService = NumOfService2 - 1
