@@ -97,10 +97,13 @@ Partial Public Class FrmConfigure
         iAnswer = MsgBox("Do you want to save parameters ?", vbQuestion + vbYesNo, "Healthmonitor")
         Select Case iAnswer
             Case vbYes
-                ' A non-numeric interval makes RetrieveValues return False, so nothing is written.
-                ' The form still closes because Cancel is never set.
+                ' An interval that CInt can't convert makes RetrieveValues return False, so nothing
+                ' is written and the form stays open for the user to correct it.
                 If RetrieveValues() Then
                     WriteValues()
+                Else
+                    MsgBox("The value is incorrect", vbExclamation, "Healthmonitor Interface")
+                    e.Cancel = True
                 End If
             Case vbNo
         End Select
@@ -109,10 +112,9 @@ Partial Public Class FrmConfigure
     ' Retrieve user entered values before closing form. Values are saved by calling
     ' WriteValues procedure on the module.
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        ' The return value is ignored here. Me.Close then raises Closing, which asks again whether
-        ' to save.
-        RetrieveValues()
-        WriteValues()
+        ' Nothing is written when RetrieveValues fails. Me.Close then raises Closing, which asks
+        ' again whether to save.
+        If RetrieveValues() Then WriteValues()
         Me.Close()
     End Sub
 
