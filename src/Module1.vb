@@ -223,8 +223,8 @@ Module Module1
     End Sub
 
     Sub TimerStop()
-        ' -1 is Timeout.Infinite for both arguments, which stops the timer without disposing it.
-        CheckTimer.Change(-1, -1)
+        ' Timeout.Infinite for both arguments stops the timer without disposing it.
+        CheckTimer.Change(Timeout.Infinite, Timeout.Infinite)
     End Sub
 
     ''' <summary>

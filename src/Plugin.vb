@@ -7,7 +7,7 @@ Public Class Plugin
         Module1.CallerNamespace = CallerNamespace
         _VerboseLogging = VerboseLogging
         myDTFI = System.Globalization.CultureInfo.InvariantCulture.DateTimeFormat
-        CheckTimer = New System.Threading.Timer(AddressOf TimerFire, Nothing, -1, -1)
+        CheckTimer = New System.Threading.Timer(AddressOf TimerFire, Nothing, System.Threading.Timeout.Infinite, System.Threading.Timeout.Infinite)
         ReadValues()
     End Sub
 
