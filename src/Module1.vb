@@ -108,15 +108,11 @@ Module Module1
 
         Try
 
-            Dim currentAssem As [Assembly] = [Assembly].GetEntryAssembly()
-            Dim Types() As Type = currentAssem.GetTypes()
             Dim flags As BindingFlags = BindingFlags.Public Or BindingFlags.Static
             Dim CheckType As Type = [Assembly].GetEntryAssembly.GetType(CallerNamespace & ".ProcessNotification")
             Dim NotifyMethod As MethodInfo = CheckType.GetMethod("ProcessNotificationEngine", flags)
 
-            Dim InvokeObject As Object = Nothing
-            Dim ParamsObject As New Object()
-            ReDim ParamsObject(6)
+            Dim ParamsObject(6) As Object
             ParamsObject(0) = Hostname
             ParamsObject(1) = _Name
             ParamsObject(2) = Result
@@ -125,7 +121,7 @@ Module Module1
             ParamsObject(5) = MessageString
             ParamsObject(6) = False
 
-            NotifyMethod.Invoke(InvokeObject, ParamsObject)
+            NotifyMethod.Invoke(Nothing, ParamsObject)
 
         Catch ex As Exception
             Log(ex.ToString)
@@ -144,16 +140,13 @@ Module Module1
                 Result = 3
             End If
 
-            Dim currentAssem As [Assembly] = [Assembly].GetEntryAssembly()
-            Dim Types() As Type = currentAssem.GetTypes()
             Dim flags As BindingFlags = BindingFlags.Public Or BindingFlags.Static
             ' Same reflection lookup on CallerNamespace.Logging. The five arguments in this order
             ' go to its Log2DB.
             Dim LoggingType As Type = [Assembly].GetEntryAssembly.GetType(CallerNamespace & ".Logging")
             Dim Log2DBMethod As MethodInfo = LoggingType.GetMethod("Log2DB", flags)
 
-            Dim InvokeObject As Object = Nothing
-            Dim ParamsObject As New Object()
+            Dim ParamsObject(4) As Object
 
             ' Each row holds the field name, the type tag and the value. GetFieldsList puts the
             ' type tag before the name.
@@ -165,14 +158,13 @@ Module Module1
             Logging_Fields(1, 1) = "String255"
             Logging_Fields(1, 2) = ServiceStatus
 
-            ReDim ParamsObject(4)
             ParamsObject(0) = Hostname
             ParamsObject(1) = _Name
             ParamsObject(2) = Result
             ParamsObject(3) = MessageString
             ParamsObject(4) = Logging_Fields
 
-            Log2DBMethod.Invoke(InvokeObject, ParamsObject)
+            Log2DBMethod.Invoke(Nothing, ParamsObject)
 
         Catch ex As Exception
             Log(ex.ToString)
@@ -185,17 +177,13 @@ Module Module1
     ''' </summary>
     Public Function Log(ByVal messagestring As String)
 
-        Dim currentAssem As [Assembly] = [Assembly].GetEntryAssembly()
-        Dim Types() As Type = currentAssem.GetTypes()
         Dim flags As BindingFlags = BindingFlags.Public Or BindingFlags.Static
         Dim LoggingType As Type = [Assembly].GetEntryAssembly.GetType(CallerNamespace & ".Logging")
         Dim TextFileLogging As MethodInfo = LoggingType.GetMethod("TextFileLogging", flags)
 
-        Dim InvokeObject2 As Object = Nothing
-        Dim ParamsObject2 As New Object()
-        ReDim ParamsObject2(0)
-        ParamsObject2(0) = "[" & _Name & "] " & messagestring
-        TextFileLogging.Invoke(InvokeObject2, ParamsObject2)
+        Dim ParamsObject(0) As Object
+        ParamsObject(0) = "[" & _Name & "] " & messagestring
+        TextFileLogging.Invoke(Nothing, ParamsObject)
 
 
     End Function
