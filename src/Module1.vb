@@ -406,7 +406,7 @@ Module Module1
                 Dim s As String
                 For Each s In myKey.GetValueNames
                     If NumOfService2 > UBound(ServiceArray, 2) Then ReDim Preserve ServiceArray(1, NumOfService2)
-                    ServiceArray(1, NumOfService2) = s.ToString
+                    ServiceArray(1, NumOfService2) = s
                     ServiceArray(0, NumOfService2) = CStr(myKey.GetValue(s))
                     NumOfService2 = NumOfService2 + 1
                 Next
@@ -494,7 +494,7 @@ Module Module1
 
                     result = 2
 
-                    ResultMessage = ResultMessage & objService.displayname & ": " & objService.State & (vbCrLf)
+                    ResultMessage = ResultMessage & objService.displayname & ": " & objService.State & vbCrLf
 
                     ' Interactive runs skip database logging and Notify, but they still update
                     ' LastResult and the stored last status below.
