@@ -396,7 +396,7 @@ Module Module1
             End If
 
             NumOfService = CountSubKey("SOFTWARE\HealthMonitor\Check\" & _Name & "\ServiceList")
-            Dim NumOfService2 As Integer = 0
+            Dim ServiceCount As Integer = 0
 
             ' Each value under ServiceList has the display name as its name and "1" or "0" as its
             ' data. CountSubKey never returns a negative number, so with no stored list every
@@ -405,15 +405,15 @@ Module Module1
                 Dim myKey As RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\HealthMonitor\Check\" & _Name & "\ServiceList", False)
                 Dim s As String
                 For Each s In myKey.GetValueNames
-                    If NumOfService2 > UBound(ServiceArray, 2) Then ReDim Preserve ServiceArray(1, NumOfService2)
-                    ServiceArray(1, NumOfService2) = s
-                    ServiceArray(0, NumOfService2) = CStr(myKey.GetValue(s))
-                    NumOfService2 = NumOfService2 + 1
+                    If ServiceCount > UBound(ServiceArray, 2) Then ReDim Preserve ServiceArray(1, ServiceCount)
+                    ServiceArray(1, ServiceCount) = s
+                    ServiceArray(0, ServiceCount) = CStr(myKey.GetValue(s))
+                    ServiceCount = ServiceCount + 1
                 Next
                 myKey.Close()
                 ' Turned into the last index as in GetServiceList, e.g. 12 registry values give
                 ' NumOfService = 11.
-                NumOfService = NumOfService2 - 1
+                NumOfService = ServiceCount - 1
             ElseIf NumOfService = 0 Then
                 GetServiceList()
             End If
@@ -459,22 +459,22 @@ Module Module1
                 Log("Starting check routine")
             End If
 
-            Dim objService As Object, servec As Integer, objSWbemServices As Object, QueryString As String, InsertComma As Integer
-            InsertComma = 0
+            Dim objService As Object, servec As Integer, objSWbemServices As Object, QueryString As String, InsertOr As Integer
+            InsertOr = 0
 
             ' Only entries flagged "1" go into the WHERE clause, and the first one gets no OR. The
             ' query is valid WQL only when at least one entry is flagged.
             QueryString = "Select * from Win32_Service WHERE"
 
             For servec = 0 To NumOfService
-                If ServiceArray(0, servec) = "1" And InsertComma = 1 Then
+                If ServiceArray(0, servec) = "1" And InsertOr = 1 Then
                     QueryString = QueryString & " OR DisplayName='" & ServiceArray(1, servec).Replace("\", "\\").Replace("'", "\'") & "'"
                 Else
-                    If ServiceArray(0, servec) = "1" And InsertComma = 0 Then
+                    If ServiceArray(0, servec) = "1" And InsertOr = 0 Then
                         ' Backslashes are doubled before quotes are escaped, so the added escape
                         ' is not doubled again: A'B\C becomes A\'B\\C inside the WQL literal.
                         QueryString = QueryString & " DisplayName ='" & ServiceArray(1, servec).Replace("\", "\\").Replace("'", "\'") & "'"
-                        InsertComma = 1
+                        InsertOr = 1
                     End If
                 End If
 
